@@ -347,14 +347,13 @@ Public Class Form1
 		Dim counter As Integer = 0
 		While Not tblCust.EOF()
 			counter += 1
-			' Delete does not move on; the next pass skips, so records 10, 20, 30 and so on
-			' are deleted, e.g. 100 of 1,000 customers.
+			' Delete does not move on, so the skip follows it too: records 10, 20, 30 and so
+			' on are deleted, e.g. 100 of 1,000 customers.
 			If counter = 10 Then
 				tblCust.Delete()
 				counter = 0
-			Else
-				tblCust.Skip(1)
 			End If
+			tblCust.Skip(1)
 		End While
 		counter = 0
 		While Not tblOrders.EOF()
@@ -362,9 +361,8 @@ Public Class Form1
 			If counter = 10 Then
 				tblOrders.Delete()
 				counter = 0
-			Else
-				tblOrders.Skip(1)
 			End If
+			tblOrders.Skip(1)
 		End While
 		EndTimerSub()
 		tblCust.Close()
