@@ -83,9 +83,6 @@ Public Class ApolloTable
 	Public Sub CreateNew(fileName As String, tableAlias As String, tableType As ApolloTableType, fieldCount As Short)
 		TableName = fileName
 		Me.TableAlias = tableAlias
-		Fields.Clear()
-		FieldsByName.Clear()
-		RecordLength = 1
 	End Sub
 
 	Public Sub CreateField(name As String, fieldType As ApolloDBType, width As Short, decimals As Short)
@@ -118,8 +115,6 @@ Public Class ApolloTable
 			Header(at + 17) = CByte(Fields(i).Decimals)
 		Next
 		Header(Header.Length - 1) = 13
-		Records.Clear()
-		Tags.Clear()
 		File.WriteAllText(TagFileName, "")
 		Stream = New FileStream(FileName, FileMode.Create, FileAccess.ReadWrite)
 		WriteAll()
@@ -139,26 +134,19 @@ Public Class ApolloTable
 		Dim data(CInt(Stream.Length) - 1) As Byte
 		Stream.Read(data, 0, data.Length)
 		Header = data.Take(BitConverter.ToInt16(data, 8)).ToArray()
-		Fields.Clear()
-		FieldsByName.Clear()
-		RecordLength = 1
 		Dim at As Integer = 32
 		While data(at) <> 13
 			AddField(Text.Encoding.ASCII.GetString(data, at, 11).TrimEnd(ChrW(0)), ChrW(data(at + 11)), data(at + 16), data(at + 17))
 			at += 32
 		End While
-		Records.Clear()
 		For i As Integer = 0 To BitConverter.ToInt32(data, 4) - 1
 			Dim record(RecordLength - 1) As Byte
 			Array.Copy(data, Header.Length + i * RecordLength, record, 0, RecordLength)
 			Records.Add(record)
 		Next
-		Tags.Clear()
-		If File.Exists(TagFileName) Then
-			For Each line As String In File.ReadAllLines(TagFileName)
-				Tags.Add(line.Split(" "c))
-			Next
-		End If
+		For Each line As String In File.ReadAllLines(TagFileName)
+			Tags.Add(line.Split(" "c))
+		Next
 		SetOrder(0)
 	End Sub
 
@@ -169,11 +157,7 @@ Public Class ApolloTable
 	End Sub
 
 	Public Sub AppendBlank()
-		Dim record(RecordLength - 1) As Byte
-		For i As Integer = 0 To record.Length - 1
-			record(i) = 32
-		Next
-		Records.Add(record)
+		Records.Add(Enumerable.Repeat(CByte(32), RecordLength).ToArray())
 		Order.Add(Records.Count - 1)
 		Position = Order.Count - 1
 		Dirty = True

@@ -190,7 +190,7 @@ Public Class Form1Tests
 		Execute(1, 2, "Displaying 6,000 records...")
 		Assert.Equal(900, Lines.Count(Function(line) line.StartsWith("------->")))
 		Assert.DoesNotContain("------->9 9 as string 9 as char", Lines)
-		AssertCustomerWithOrders(8, "8 as string 8 as char", "40 8 8", "41 8 8", "42 8 8", "43 8 8")
+		AssertCustomerWithOrders(8, "8 as string 8 as char", "40 8 8", "41 8 8", "42 8 8", "43 8 8", "44 8 8")
 		AssertCustomerWithOrders(1, "1 as string 1 as char", "5 1 1", "6 1 1", "7 1 1", "8 1 1")
 		AssertCustomerWithOrders(10, "10 as string 10 as char", "50 10 10", "51 10 10", "52 10 10", "53 10 10", "54 10 10")
 	End Sub
