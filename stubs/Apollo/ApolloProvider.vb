@@ -1,5 +1,6 @@
-' Stand-in for the ADO.NET provider of the Apollo xBase database library, which cannot be had:
-' the members that Form1 calls, running the three statement forms it sends on ApolloTable.
+' Stand-in for the ADO.NET provider of the xBase database library behind the namespace Apollo,
+' which cannot be had: the members that Form1 calls, running the three statement forms it sends
+' on ApolloTable.
 
 ''' <summary>
 ''' The folder of the tables; a command runs only while its connection is open.

@@ -1,5 +1,6 @@
-' Stand-in for the Apollo xBase database library, which cannot be had: it keeps only the members
-' that Form1 calls, and does their work on real .dbf files in the dBASE layout.
+' Stand-in for the xBase database library behind the namespace Apollo, which cannot be had: it
+' keeps only the members that Form1 calls, and does their work on real .dbf files in the dBASE
+' layout.
 
 Public Enum ApolloTableType
 	Dbfvfp
