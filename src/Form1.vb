@@ -13,6 +13,10 @@ Public Class Form1
 	Private TableCustName As String
 	Private TableOrdName As String
 	Private TableCompName As String
+	' The last ID_Comp that AddRows gave out since the Computer table was created.
+	Private LastCompID As Integer = 0
+	' The ID_Cust that the next AddRecordsDDA starts from.
+	Private NextCustID As Integer = 0
 	Private ElapsedTime As Double = 0
 	Private StartTimer As DateTime = DateTime.Now
 	Private EndTimer As DateTime = DateTime.Now
@@ -187,6 +191,7 @@ Public Class Form1
 		tblCust.CreateField("Data", ApolloDBType.Memo, CShort(10), CShort(0))
 		' The index tags below are built after this call, once the fields they index exist.
 		tblCust.CreateExec()
+		NextCustID = 0
 
 		' Create index tags
 		tblCust.IndexTag("", "PKey", "ID_Cust", ApolloIndexOptions.Primary, False, "")
@@ -220,6 +225,7 @@ Public Class Form1
 		tblComputer.CreateField("Present", ApolloDBType.Logical, CShort(1), CShort(0))
 
 		tblComputer.CreateExec()
+		LastCompID = 0
 
 		' Create index tags
 		tblComputer.IndexTag("", "PKey", "ID_Comp", ApolloIndexOptions.Primary, False, "")
@@ -249,7 +255,8 @@ Public Class Form1
 		' The timer starts after both tables are open, so opening time is not counted.
 		StartTimerSub("Adding 5,000 records to tables...")
 
-		For i As Integer = 0 To 999
+		' IDs go on from the last run's, so each stays unique in the PKey tag.
+		For i As Integer = NextCustID To NextCustID + 999
 			Dim idx As String = i.ToString()
 			tblCust.AppendBlank()
 			tblCust.PutInteger("ID_Cust", i)
@@ -272,6 +279,7 @@ Public Class Form1
 				tblOrders.Commit()
 			Next
 		Next
+		NextCustID += 1000
 
 		tblCust.Close()
 		tblOrders.Close()
@@ -526,9 +534,8 @@ Public Class Form1
 		cmd.Parameters.Add(New ApolloParameter("@Present", ApolloDBType.Logical))
 		conn.Open()
 		For i As Integer = 1 To 1000
-			' IDs restart at 1 on each run, so a second run repeats 1 to 1000 against the PKey
-			' tag.
-			cmd.Parameters("@ID_Comp").Value = CDbl(i)
+			' IDs go on from the last run's, so each stays unique in the PKey tag.
+			cmd.Parameters("@ID_Comp").Value = CDbl(LastCompID + i)
 			cmd.Parameters("@Name").Value = "SuperComp" + rand.Next(100).ToString()
 			cmd.Parameters("@Manufact").Value = DateTime.Now
 			' Prices fall in 0 to under 1000, so about 200 of 1,000 rows match price < 200.
@@ -537,6 +544,7 @@ Public Class Form1
 			cmd.Parameters("@Present").Value = True
 			cmd.ExecuteNonQuery()
 		Next
+		LastCompID += 1000
 		conn.Close()
 		DisplayProvider("select * from computer")
 		' The timer stops after DisplayProvider, so the time includes filling the DataSet.

@@ -88,6 +88,8 @@ Public Class Form1Tests
 		Assert.True(Grid.Rows.Cast(Of DataRow)().All(Function(row) CBool(row("Present")) AndAlso CDate(row("Manufact")) = DateTime.Today))
 		Execute(0, 0, "Adding 1000 rows...")
 		Assert.Equal(2000, Grid.Rows.Count)
+		' The second run's IDs go on after the first's, so none repeats in the PKey tag.
+		Assert.Equal(Enumerable.Range(1, 2000).Select(Function(i) CDec(i)), Grid.Rows.Cast(Of DataRow)().Select(Function(row) CDec(row("ID_Comp"))))
 		Assert.Equal(2000, RecordCount("Computer.dbf"))
 	End Sub
 
@@ -131,6 +133,10 @@ Public Class Form1Tests
 		Execute(1, 1, "Adding 5,000 records to tables...")
 		Assert.Equal(1000, RecordCount("Customer.dbf"))
 		Assert.Equal(5000, RecordCount("Orders.dbf"))
+		' A second run goes on with customer 1000 and its orders 5000 to 5004.
+		Execute(1, 1, "Adding 5,000 records to tables...")
+		Assert.Contains("      10001000 as string", File.ReadAllText("Customer.dbf"))
+		Assert.Contains("      5000      1000", File.ReadAllText("Orders.dbf"))
 	End Sub
 
 	' Customer id's line followed by its own orders alone.
