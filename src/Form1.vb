@@ -404,6 +404,8 @@ Public Class Form1
 				' Using Filter
 				tblOrders.SetFilter("ID_Cust = " & tblCust.GetInteger("ID_Cust").ToString())
 			End If
+			' Neither moves the record pointer, which the last customer's loop left at EOF.
+			tblOrders.GoTop()
 			While Not tblOrders.EOF()
 				listDDA.Items.Add(tblOrders.GetInteger("ID_Ord").ToString() & " " & tblOrders.GetInteger("ID_Cust") & " " & tblOrders.GetString("Name"))
 				tblOrders.Skip(1)

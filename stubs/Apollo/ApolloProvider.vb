@@ -73,6 +73,7 @@ Public Class ApolloCommand
 		table.TableName = Connection.Database & parts.Groups("table").Value & ".dbf"
 		table.Open()
 		table.SetFilter(parts.Groups("where").Value)
+		table.GoTop()
 		Return table
 	End Function
 

@@ -388,15 +388,18 @@ Public Class ApolloTable
 		GoTop()
 	End Sub
 
+	''' <summary>
+	''' Keeps to the records whose key in the active order lies from low to high; the record
+	''' pointer stays where it is until the next move.
+	''' </summary>
 	Public Sub SetScope(low As String, high As String)
 		ScopeLow = low
 		ScopeHigh = high
-		GoTop()
 	End Sub
 
 	''' <summary>
 	''' Keeps to the records for which "Field op value" holds, the value a number or a quoted
-	''' string; an empty expression clears the filter.
+	''' string; an empty expression clears the filter. The record pointer stays where it is.
 	''' </summary>
 	Public Sub SetFilter(expression As String)
 		FilterField = Nothing
@@ -406,7 +409,6 @@ Public Class ApolloTable
 			FilterOp = parts.Groups(2).Value
 			FilterValue = parts.Groups(3).Value
 		End If
-		GoTop()
 	End Sub
 
 	''' <summary>
