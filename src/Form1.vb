@@ -178,17 +178,17 @@ Public Class Form1
 		End If
 
 		' Create Customer table
-		tblCust.CreateNew(TableCustName, CUSTOMER_ALIAS, ApolloTableType.Dbfvfp, CShort(10))
-		tblCust.CreateField("ID_Cust", ApolloDBType.Numeric, CShort(10), CShort(0))
-		tblCust.CreateField("FName", ApolloDBType.Char, CShort(20), CShort(0))
-		tblCust.CreateField("LName", ApolloDBType.Char, CShort(20), CShort(0))
-		tblCust.CreateField("Age", ApolloDBType.Numeric, CShort(10), CShort(0))
-		tblCust.CreateField("State", ApolloDBType.Char, CShort(2), CShort(0))
-		tblCust.CreateField("Zip", ApolloDBType.Char, CShort(10), CShort(0))
-		tblCust.CreateField("Descr", ApolloDBType.Memo, CShort(10), CShort(0))
-		tblCust.CreateField("IDate", ApolloDBType.Date, CShort(8), CShort(0))
-		tblCust.CreateField("Blb", ApolloDBType.Memo, CShort(10), CShort(0))
-		tblCust.CreateField("Data", ApolloDBType.Memo, CShort(10), CShort(0))
+		tblCust.CreateNew(TableCustName, CUSTOMER_ALIAS, ApolloTableType.Dbfvfp, 10)
+		tblCust.CreateField("ID_Cust", ApolloDBType.Numeric, 10, 0)
+		tblCust.CreateField("FName", ApolloDBType.Char, 20, 0)
+		tblCust.CreateField("LName", ApolloDBType.Char, 20, 0)
+		tblCust.CreateField("Age", ApolloDBType.Numeric, 10, 0)
+		tblCust.CreateField("State", ApolloDBType.Char, 2, 0)
+		tblCust.CreateField("Zip", ApolloDBType.Char, 10, 0)
+		tblCust.CreateField("Descr", ApolloDBType.Memo, 10, 0)
+		tblCust.CreateField("IDate", ApolloDBType.Date, 8, 0)
+		tblCust.CreateField("Blb", ApolloDBType.Memo, 10, 0)
+		tblCust.CreateField("Data", ApolloDBType.Memo, 10, 0)
 		' The index tags below are built after this call, once the fields they index exist.
 		tblCust.CreateExec()
 		NextCustID = 0
@@ -201,11 +201,11 @@ Public Class Form1
 		tblCust.Close()
 
 		' Create Orders table
-		tblOrders.CreateNew(TableOrdName, ORDERS_ALIAS, ApolloTableType.Dbfvfp, CShort(4))
-		tblOrders.CreateField("ID_Ord", ApolloDBType.Numeric, CShort(10), CShort(0))
-		tblOrders.CreateField("ID_Cust", ApolloDBType.Numeric, CShort(10), CShort(0))
-		tblOrders.CreateField("Name", ApolloDBType.Char, CShort(20), CShort(0))
-		tblOrders.CreateField("Quant", ApolloDBType.Numeric, CShort(10), CShort(0))
+		tblOrders.CreateNew(TableOrdName, ORDERS_ALIAS, ApolloTableType.Dbfvfp, 4)
+		tblOrders.CreateField("ID_Ord", ApolloDBType.Numeric, 10, 0)
+		tblOrders.CreateField("ID_Cust", ApolloDBType.Numeric, 10, 0)
+		tblOrders.CreateField("Name", ApolloDBType.Char, 20, 0)
+		tblOrders.CreateField("Quant", ApolloDBType.Numeric, 10, 0)
 		' The ID_Cust tag built next is what DisplayDataDDA orders by for SetScope.
 		tblOrders.CreateExec()
 		' Create index tags
@@ -214,15 +214,15 @@ Public Class Form1
 		tblOrders.Close()
 
 		' Create Computer table
-		tblComputer.CreateNew(TableCompName, COMPUTER_ALIAS, ApolloTableType.Dbfvfp, CShort(10))
-		tblComputer.CreateField("ID_Comp", ApolloDBType.Numeric, CShort(12), CShort(0))
-		tblComputer.CreateField("Name", ApolloDBType.Char, CShort(30), CShort(0))
-		tblComputer.CreateField("Manufact", ApolloDBType.Date, CShort(8), CShort(0))
+		tblComputer.CreateNew(TableCompName, COMPUTER_ALIAS, ApolloTableType.Dbfvfp, 10)
+		tblComputer.CreateField("ID_Comp", ApolloDBType.Numeric, 12, 0)
+		tblComputer.CreateField("Name", ApolloDBType.Char, 30, 0)
+		tblComputer.CreateField("Manufact", ApolloDBType.Date, 8, 0)
 		' Width 9 with 2 decimals holds at most 999999.99, enough for the prices AddRows
 		' writes.
-		tblComputer.CreateField("Price", ApolloDBType.Float, CShort(9), CShort(2))
-		tblComputer.CreateField("Count", ApolloDBType.Numeric, CShort(12), CShort(0))
-		tblComputer.CreateField("Present", ApolloDBType.Logical, CShort(1), CShort(0))
+		tblComputer.CreateField("Price", ApolloDBType.Float, 9, 2)
+		tblComputer.CreateField("Count", ApolloDBType.Numeric, 12, 0)
+		tblComputer.CreateField("Present", ApolloDBType.Logical, 1, 0)
 
 		tblComputer.CreateExec()
 		LastCompID = 0
@@ -317,7 +317,7 @@ Public Class Form1
 				tblCust.PutDate("IDate", System.DateTime.Today)
 				tblCust.Commit()
 			End If
-			tblCust.Skip(CInt(1))
+			tblCust.Skip(1)
 		End While
 		idx = "Updated "
 		i = 0
@@ -329,7 +329,7 @@ Public Class Form1
 				tblOrders.PutInteger("Quant", i)
 				tblOrders.Commit()
 			End If
-			tblOrders.Skip(CInt(1))
+			tblOrders.Skip(1)
 		End While
 		EndTimerSub()
 		tblCust.Close()
@@ -541,7 +541,7 @@ Public Class Form1
 			cmd.Parameters("@Name").Value = "SuperComp" + rand.Next(100).ToString()
 			cmd.Parameters("@Manufact").Value = DateTime.Now
 			' Prices fall in 0 to under 1000, so about 200 of 1,000 rows match price < 200.
-			cmd.Parameters("@Price").Value = CDbl((1000 * rand.NextDouble()))
+			cmd.Parameters("@Price").Value = 1000 * rand.NextDouble()
 			cmd.Parameters("@Cnt").Value = CDbl(rand.Next(100))
 			cmd.Parameters("@Present").Value = True
 			cmd.ExecuteNonQuery()
