@@ -111,16 +111,12 @@ Public Class Form1
 		Select Case actionsProvider.SelectedIndex
 			Case 0
 				AddRows()
-				Exit Select
 			Case 1
 				SelectRows()
-				Exit Select
 			Case 2
 				DeleteRows()
-				Exit Select
 			Case 3
 				DeleteAllRows()
-				Exit Select
 		End Select
 	End Sub
 
@@ -129,34 +125,24 @@ Public Class Form1
 		Select Case actionsDDA.SelectedIndex
 			Case 0
 				CreateNewDatabaseDDA()
-				Exit Select
 			Case 1
 				AddRecordsDDA()
-				Exit Select
 			Case 2
 				DisplayDataDDA(1)
-				Exit Select
 			Case 3
 				DisplayDataDDA(2)
-				Exit Select
 			Case 4
 				UpdateRecordsDDA()
-				Exit Select
 			Case 5
 				FindRow()
-				Exit Select
 			Case 6
 				DeleteRecordsDDA()
-				Exit Select
 			Case 7
 				AddBLOBData()
-				Exit Select
 			Case 8
 				UpdateBLOBData()
-				Exit Select
 			Case 9
 				EncryptDatabase()
-				Exit Select
 		End Select
 	End Sub
 
