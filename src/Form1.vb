@@ -254,12 +254,11 @@ Public Class Form1
 			tblCust.PutMemo("Descr", idx & " This is big memo")
 			tblCust.PutDate("IDate", System.DateTime.Today)
 			tblCust.Commit()
-			Dim id As Integer = i
-			For j As Integer = 0 To 5 - 1
+			For j As Integer = 0 To 4
 				tblOrders.AppendBlank()
 				' Order IDs are unique across customers: customer 7 gets orders 35 to 39.
-				tblOrders.PutInteger("ID_Ord", (id * 5 + j))
-				tblOrders.PutInteger("ID_Cust", id)
+				tblOrders.PutInteger("ID_Ord", i * 5 + j)
+				tblOrders.PutInteger("ID_Cust", i)
 				tblOrders.PutString("Name", idx)
 				tblOrders.PutInteger("Quant", i)
 				tblOrders.Commit()
