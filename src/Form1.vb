@@ -428,10 +428,10 @@ Public Class Form1
 	Private Sub AddBLOBData()
 		' Dim with 100 gives 101 elements, indexes 0 to 100; the loop fills 0 to 99, so
 		' element 100 stays 0.
-		Dim m_RawData(100) As Byte
+		Dim rawData(100) As Byte
 		Dim tblCust As New ApolloTable()
 		For i As Integer = 0 To 99
-			m_RawData(i) = CByte(i)
+			rawData(i) = CByte(i)
 		Next
 
 		StartTimerSub("Add row with BLOB data...")
@@ -442,7 +442,7 @@ Public Class Form1
 		tblCust.AppendBlank()
 		tblCust.PutString("FName", "Row with blob data")
 		tblCust.PutInteger("Age", 25)
-		tblCust.PutBlob("Blb", m_RawData)
+		tblCust.PutBlob("Blb", rawData)
 		tblCust.Commit()
 		' Close table
 		tblCust.Close()
@@ -452,10 +452,10 @@ Public Class Form1
 
 	Private Sub UpdateBLOBData()
 		' As in AddBLOBData, the array holds 101 bytes and the last one stays 0.
-		Dim m_RawData(100) As Byte
+		Dim rawData(100) As Byte
 		Dim tblCust As New ApolloTable()
 		For i As Integer = 0 To 99
-			m_RawData(i) = CByte(i)
+			rawData(i) = CByte(i)
 		Next
 
 		StartTimerSub("Update BLOB data...")
@@ -467,7 +467,7 @@ Public Class Form1
 		' appended by AddBLOBData.
 		tblCust.GoTop()
 		tblCust.PutString("FName", "Row with blob data")
-		tblCust.PutBlob("Blb", m_RawData)
+		tblCust.PutBlob("Blb", rawData)
 		tblCust.Commit()
 		' Close table
 		tblCust.Close()
